@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" Inherits="admin_emailtemplates_edit" ViewStateEncryptionMode="Always" CodeFile="~/admin/emailtemplates/edit.aspx.vb" %>
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="admin_emailtemplates_edit" ViewStateEncryptionMode="Always" CodeBehind="edit.aspx.vb" %>
 <%@ Register Assembly="Telerik.Web.UI" Namespace="Telerik.Web.UI" TagPrefix="telerik" %>
 
 <!DOCTYPE html>
