@@ -1,0 +1,50 @@
+''' <summary>
+''' The Edit Email Template page through the started site, signed in through the sign-in stand-in.
+''' Templates 1 (with a stored script), 2 (a locked category) and 3 (changed by the tests) are seeded.
+''' </summary>
+Public Class EditPageTests
+    Const EditPage As String = "/admin/emailtemplates/edit.aspx?EmailTemplateID="
+
+    Private Shared Function SignedIn(userName As String) As Browser
+        Dim browser As New Browser
+        browser.SignIn(userName)
+        Return browser
+    End Function
+
+    <Fact>
+    Public Sub OpenTemplate_SignsInAndShowsTheTemplateWithItsBodySanitised()
+        Dim browser As New Browser
+        Dim toSignIn = browser.GetPage(EditPage & "1")
+        Assert.Equal("/login.aspx?ReturnUrl=%2fadmin%2femailtemplates%2fedit.aspx%3fEmailTemplateID%3d1", toSignIn.Headers.Location.OriginalString)
+        Assert.Equal(EditPage & "1", browser.SignIn("admin", toSignIn.Headers.Location.OriginalString).Headers.Location.OriginalString)
+
+        Dim page = Browser.Text(browser.GetPage(EditPage & "1"))
+        Assert.Contains("<span id=""CategoryLabel"">Password Shared</span>", page)
+        Assert.Contains("value=""A password has been shared with you""", page)
+        Assert.Contains("value=""security@example.com"" name=""GenericMailboxes""", page)
+        Assert.Contains("has shared the password [SharedPassword] with you.", page)
+        Assert.DoesNotContain("alert(1)", page)
+        Assert.DoesNotContain("disabled", page)
+        ' Insert Variable: the editor's dropdown hands the placeholders to the page's own handler.
+        Assert.Matches("<select onchange=""RadEditorCommand\([^""]*'OnClientCommandExecuting', this\)""><option>Insert Variable</option><option value=""\[ToFirstName\]"">", page)
+    End Sub
+
+    <Fact>
+    Public Sub OpenTemplate_WithoutTheRoleOrForAnUnknownTemplate_GoesToTheErrorPage()
+        Assert.Equal("/error/nonsecurityadmin.aspx", SignedIn("user").GetPage(EditPage & "1").Headers.Location.OriginalString)
+        Assert.Equal("/error/recordnotfound.aspx", SignedIn("admin").GetPage(EditPage & "x").Headers.Location.OriginalString)
+    End Sub
+
+    <Fact>
+    Public Sub OpenTemplate_OnAPassiveNodeWithNoMailServerAndALockedCategory_DisablesSaveTestAndMailboxes()
+        Browser.Sql("UPDATE SystemSettings SET MailServer = '', PassiveNode = true")
+        Try
+            Dim page = Browser.Text(SignedIn("admin").GetPage(EditPage & "2"))
+            Assert.Contains("name=""GenericMailboxes"" disabled=""disabled""", page)
+            Assert.Matches("<a id=""TestButton"" title=""No email server details [^""]*"" class=""[^""]*stLink2_Disabled"">Test Email</a>", page)
+            Assert.Matches("<a id=""SaveButton"" [^>]*class=""[^""]*stLink2_Disabled"">Save</a>", page)
+        Finally
+            Browser.Sql("UPDATE SystemSettings SET MailServer = '127.0.0.1', PassiveNode = false")
+        End Try
+    End Sub
+End Class
