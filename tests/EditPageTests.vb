@@ -4,6 +4,7 @@
 ''' </summary>
 Public Class EditPageTests
     Const EditPage As String = "/admin/emailtemplates/edit.aspx?EmailTemplateID="
+    Const Template3 As String = "SELECT EmailSubject || '|' || EmailBody || '|' || GenericMailboxes FROM EmailTemplates WHERE EmailTemplateID = 3"
 
     Private Shared Function SignedIn(userName As String) As Browser
         Dim browser As New Browser
@@ -46,5 +47,26 @@ Public Class EditPageTests
         Finally
             Browser.Sql("UPDATE SystemSettings SET MailServer = '127.0.0.1', PassiveNode = false")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Save_StoresTheTemplateAndReturnsToTheListShowingIt()
+        Dim browser = SignedIn("admin")
+        Dim subject = "Saved " & Guid.NewGuid().ToString("N")
+        Dim saved = browser.PostBack(EditPage & "3", "SaveButton", "EmailSubject", subject, "GenericMailboxes", "team@example.com", "RadEditor1", Uri.EscapeDataString("<p>Hi [ToFirstName]</p>"))
+        Assert.Equal("/admin/emailtemplates/default.aspx", saved.Headers.Location.OriginalString)
+        Assert.Equal(subject & "|<p>Hi [ToFirstName]</p>|team@example.com", Browser.Sql(Template3))
+        Assert.Contains(subject, Browser.Text(browser.GetPage("/admin/emailtemplates/default.aspx")))
+    End Sub
+
+    <Fact>
+    Public Sub SaveAnOverlongBodyOrCancel_StoresNothing()
+        Dim browser = SignedIn("admin")
+        Dim before = Browser.Sql(Template3)
+        Dim tooLong = browser.PostBack(EditPage & "3", "SaveButton", "EmailSubject", "Too long", "RadEditor1", New String("x"c, 8001)).Headers.Location.OriginalString
+        Assert.Equal("/error/fieldlengtherror.aspx?fieldname=Email Body&length=8000", tooLong)
+        Assert.Contains("The field Email Body is longer than its limit of 8000 characters", Browser.Text(browser.GetPage(tooLong)))
+        Assert.Equal("/admin/emailtemplates/default.aspx", browser.PostBack(EditPage & "3", "CancelButton", "EmailSubject", "Cancelled").Headers.Location.OriginalString)
+        Assert.Equal(before, Browser.Sql(Template3))
     End Sub
 End Class
