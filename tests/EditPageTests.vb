@@ -69,4 +69,27 @@ Public Class EditPageTests
         Assert.Equal("/admin/emailtemplates/default.aspx", browser.PostBack(EditPage & "3", "CancelButton", "EmailSubject", "Cancelled").Headers.Location.OriginalString)
         Assert.Equal(before, Browser.Sql(Template3))
     End Sub
+
+    <Fact>
+    Public Sub TestEmail_SendsTheBodyWithItsPlaceholdersReplacedToTheSignedInUser()
+        Dim mailbox = Path.Combine(AppContext.BaseDirectory, "../../../../.run/mail/new")
+        Dim before = Directory.GetFiles(mailbox)
+        Assert.Equal(HttpStatusCode.OK, SignedIn("admin").PostBack(EditPage & "1", "TestButton", "RadEditor1", "Hi%20[ToFirstName]%2C%20[SharedPassword]").StatusCode)
+        Dim message = File.ReadAllText(Directory.GetFiles(mailbox).Except(before).Single())
+        Assert.Contains("To: alice@example.com", message)
+        Assert.Contains("Hi Alice, Test_Shared Password", message)
+    End Sub
+
+    <Fact>
+    Public Sub TestEmail_WhenTheMailServerCannotBeReached_ReturnsThePageAndLogsTheError()
+        Const Logged As String = "SELECT count(*) FROM DebugInfo WHERE Severity = 'Error'"
+        Browser.Sql("UPDATE SystemSettings SET MailServerPort = 1")
+        Try
+            Dim before = Browser.Sql(Logged)
+            Assert.Equal(HttpStatusCode.OK, SignedIn("admin").PostBack(EditPage & "1", "TestButton").StatusCode)
+            Assert.Equal(before + 1, Browser.Sql(Logged))
+        Finally
+            Browser.Sql("UPDATE SystemSettings SET MailServerPort = 2525")
+        End Try
+    End Sub
 End Class
