@@ -28,8 +28,8 @@ Public Class Browser
         Return client.PostAsync(Root & path, New FormUrlEncodedContent(form)).Result
     End Function
 
-    Public Function SignIn(userName As String, Optional returnUrl As String = "/login.aspx") As HttpResponseMessage
-        Return PostBack(returnUrl, "", "UserName", userName, "SignInButton", "Sign in")
+    Public Function SignIn(userName As String, Optional signInPage As String = "/login.aspx") As HttpResponseMessage
+        Return PostBack(signInPage, "", "UserName", userName, "SignInButton", "Sign in")
     End Function
 
     Public Shared Function Text(response As HttpResponseMessage) As String
