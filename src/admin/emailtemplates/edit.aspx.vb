@@ -138,9 +138,11 @@ Public Class admin_emailtemplates_edit
 	Shared Sub SendEmail(ByVal strSubject As String, ByVal strFromAddress As String, ByVal strToAddress As String, ByVal strBody As String)
 
 		Dim RedirectURL As String = ""
+		Dim mailClient As System.Net.Mail.SmtpClient = Nothing
+		Dim mailMsg As System.Net.Mail.MailMessage = Nothing
 
 		Try
-			Dim mailClient As New System.Net.Mail.SmtpClient
+			mailClient = New System.Net.Mail.SmtpClient
 			' The timeout is in milliseconds, so 300000 is five minutes.
 			mailClient.Timeout = 300000
 			mailClient.Host = HttpContext.Current.Session("MailServer")
@@ -161,8 +163,6 @@ Public Class admin_emailtemplates_edit
 
 			mailClient.DeliveryMethod = System.Net.Mail.SmtpDeliveryMethod.Network
 
-			Dim mailMsg As System.Net.Mail.MailMessage
-
 			' Build the MailMessage
 			mailMsg = New System.Net.Mail.MailMessage
 			mailMsg.To.Clear()
@@ -176,10 +176,6 @@ Public Class admin_emailtemplates_edit
 			' Send it...
 			mailClient.Send(mailMsg)
 
-			' Clean up
-			mailMsg.Dispose()
-			mailClient.Dispose()
-
 		Catch ex As Exception
 			If ex.Message = "RedirectException" Then
 				HttpContext.Current.Response.Redirect(RedirectURL, True)
@@ -188,6 +184,10 @@ Public Class admin_emailtemplates_edit
 				HttpContext.Current.Session("stacktrace") = ex.StackTrace.ToString()
 				AddDebugInfoData("General Error", "Error Code = " & ex.Message.ToString() & ", StackTrace = " & ex.StackTrace.ToString(), "Error")
 			End If
+		Finally
+			' Clean up, also when the send fails
+			If mailMsg IsNot Nothing Then mailMsg.Dispose()
+			If mailClient IsNot Nothing Then mailClient.Dispose()
 		End Try
 
 	End Sub
