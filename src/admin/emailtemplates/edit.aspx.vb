@@ -73,10 +73,7 @@ Public Class admin_emailtemplates_edit
 
 	Sub PopulateFields()
 
-		Dim strErrorMsg As String = ""
-
-		Dim dt As New DataTable
-		dt = QueryEmailTemplate(LCase(Request.QueryString("EmailTemplateID")))
+		Dim dt As DataTable = QueryEmailTemplate(LCase(Request.QueryString("EmailTemplateID")))
 
 		If dt.Rows.Count = 0 Then
 			HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name.ToString()
