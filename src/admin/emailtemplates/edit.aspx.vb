@@ -76,7 +76,7 @@ Public Class admin_emailtemplates_edit
 		Dim dt As DataTable = QueryEmailTemplate(LCase(Request.QueryString("EmailTemplateID")))
 
 		If dt.Rows.Count = 0 Then
-			HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name.ToString()
+			HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name
 			' The redirect passes False, so this method carries on and still disposes the table.
 			Response.Redirect("/error/recordnotfound.aspx", False)
 		Else
@@ -177,9 +177,9 @@ Public Class admin_emailtemplates_edit
 			If ex.Message = "RedirectException" Then
 				HttpContext.Current.Response.Redirect(RedirectURL, True)
 			Else
-				HttpContext.Current.Session("ErrorCode") = ex.Message.ToString()
-				HttpContext.Current.Session("stacktrace") = ex.StackTrace.ToString()
-				AddDebugInfoData("General Error", "Error Code = " & ex.Message.ToString() & ", StackTrace = " & ex.StackTrace.ToString(), "Error")
+				HttpContext.Current.Session("ErrorCode") = ex.Message
+				HttpContext.Current.Session("stacktrace") = ex.StackTrace
+				AddDebugInfoData("General Error", "Error Code = " & ex.Message & ", StackTrace = " & ex.StackTrace, "Error")
 			End If
 		Finally
 			' Clean up, also when the send fails
