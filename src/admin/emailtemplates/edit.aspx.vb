@@ -102,10 +102,10 @@ Public Class admin_emailtemplates_edit
 	Protected Sub TestButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TestButton.Click
 
 		Dim body As String = RadEditor1.Content
-		Dim strToAddress As String
+		Dim strFromAddress As String
 		Dim SiteURL As String = ""
 
-		strToAddress = Session("FirstName") & " " & Session("Surname") & " <" & Session("EmailAddress") & ">"
+		strFromAddress = Session("FirstName") & " " & Session("Surname") & " <" & Session("EmailAddress") & ">"
 		SiteURL = "<a href='" & HttpContext.Current.Session("SiteURL") & "'>" & HttpContext.Current.Session("SiteURL") & "</a>"
 
 		' The test goes from and to the signed-in user, so sender and recipient names both come
@@ -123,7 +123,7 @@ Public Class admin_emailtemplates_edit
 
 		body = Replace(body, "[FirstNameOwnership]", "Test_FirstName")
 
-		SendEmail(EmailSubject.Text, strToAddress, Session("EmailAddress"), body)
+		SendEmail(EmailSubject.Text, strFromAddress, Session("EmailAddress"), body)
 
 	End Sub
 
